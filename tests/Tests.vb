@@ -6,7 +6,6 @@ Module Tests
     Dim passed, failed As Integer
 
     Function Main() As Integer
-        ' The first test runs ./start, which builds the shell stand-in that the icon tests load.
         Check("start: the window shows and the program keeps running", AddressOf StartShowsWindow)
         Check("renamed copy: two message boxes, then exit 255 with no window", AddressOf RenamedCopyExits)
         Check("second copy: one message box, then exit 255; the first runs on", AddressOf SecondCopyExits)
