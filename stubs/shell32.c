@@ -50,7 +50,7 @@ unsigned ExtractIconExW(const uint16_t *file, int index, void **large, void **sm
     iconv(utf8, (char **)&file, &in_left, &out, &out_left);
     iconv_close(utf8);
     *out = 0;
-    if (count == 0 || access(path, F_OK) != 0)
+    if (access(path, F_OK) != 0)
         return 0;
     if (large && (*large = blank_icon(32)))
         given++;
