@@ -1,6 +1,6 @@
 /* Stand-in for the Windows shell (shell32.dll, Shell32.dll) and for user32.dll, so that DorbeTra
- * runs under Mono on Linux. ./start builds it as libshell32.so, beside the names libShell32.so and
- * libuser32.so, where Mono's DllImport finds it.
+ * runs under Mono on Linux. stubs/build builds it as libshell32.so, beside the names libShell32.so
+ * and libuser32.so, where Mono's DllImport finds it.
  * - ExtractAssociatedIcon and ExtractIconExW give blank placeholder icons (libgdiplus bitmaps, which
  *   Mono takes as icon handles), and none for a file that does not exist; DestroyIcon frees one.
  * - Loaded with LD_PRELOAD, it stands in for the shell opening a URL in the browser. Mono first runs
@@ -10,7 +10,6 @@
 #include <dlfcn.h>
 #include <iconv.h>
 #include <stdint.h>
-#include <stdlib.h>
 #include <string.h>
 #include <sys/stat.h>
 #include <unistd.h>
