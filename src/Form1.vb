@@ -84,13 +84,17 @@ Public Class Form1
             Select Case largeIcon
                 'returns the large icon
                 Case True
-                    Return Icon.FromHandle(ptr)
+                    Return Icon.FromHandle(ptr).Clone()
                 ' returns the small icon
                 Case Else
-                    Return Icon.FromHandle(ptr2)
+                    Return Icon.FromHandle(ptr2).Clone()
             End Select
         Catch
             Return Nothing
+        Finally
+            ' Both handles are freed; the clone stays usable, as in ExtractIcon.
+            DestroyIcon(ptr)
+            DestroyIcon(ptr2)
         End Try
     End Function
 
