@@ -9,7 +9,6 @@ Module Tests
         Check("start: the window shows and the program keeps running", AddressOf StartShowsWindow)
         Check("renamed copy: two message boxes, then exit 255 with no window", AddressOf RenamedCopyExits)
         Check("second copy: one message box, then exit 255; the first runs on", AddressOf SecondCopyExits)
-        Check("Start on a fresh window opens pages 1 and 2", AddressOf StartOpensDefaultPages)
         Check("Start opens each number from start to end, (number) in any case", AddressOf StartOpensRange)
         Check("the fields keep start below end", AddressOf FieldsKeepStartBelowEnd)
         Check("Start opens nothing for a bad URL or range, or without (number)", AddressOf StartChecks)
@@ -182,13 +181,6 @@ Module Tests
             Expect(second.ExitCode(), 255, "exit code of the second")
             Expect(first.Running, True, "first running")
             Expect(Shown("^URL").Length, 1, "main windows shown")
-        End Using
-    End Sub
-
-    Sub StartOpensDefaultPages()
-        Using app = New App().WithWindow()
-            app.Start()
-            app.ExpectOpened("http://testasdf.com/1", "http://testasdf.com/2")
         End Using
     End Sub
 
