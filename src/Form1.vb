@@ -75,26 +75,26 @@ Public Class Form1
 
     'Icon파일 추출 매소드
     Public Shared Function Extract_Icon(ByVal file As String, ByVal number As Integer, ByVal largeIcon As Boolean) As Icon
-        Dim ptr, ptr2 As IntPtr
+        Dim hLargeIcon, hSmallIcon As IntPtr
 
         ' reads the actual icons from the handle
-        ExtractIconEx(file, number, ptr, ptr2, 1)
+        ExtractIconEx(file, number, hLargeIcon, hSmallIcon, 1)
 
         Try
             Select Case largeIcon
                 'returns the large icon
                 Case True
-                    Return Icon.FromHandle(ptr).Clone()
+                    Return Icon.FromHandle(hLargeIcon).Clone()
                 ' returns the small icon
                 Case Else
-                    Return Icon.FromHandle(ptr2).Clone()
+                    Return Icon.FromHandle(hSmallIcon).Clone()
             End Select
         Catch
             Return Nothing
         Finally
             ' Both handles are freed; the clone stays usable, as in ExtractIcon.
-            DestroyIcon(ptr)
-            DestroyIcon(ptr2)
+            DestroyIcon(hLargeIcon)
+            DestroyIcon(hSmallIcon)
         End Try
     End Function
 
