@@ -43,7 +43,7 @@ Public Class Form1
         Dim clonedIcon As Icon = Nothing
         Using icon As Icon = Icon.FromHandle(hIcon)
             ' The clone is returned so the icon stays usable after DestroyIcon frees the handle.
-            clonedIcon = CType(icon.Clone(), Icon)
+            clonedIcon = icon.Clone()
 
             DestroyIcon(hIcon)
         End Using
@@ -57,7 +57,7 @@ Public Class Form1
         Dim shinfo = New SHFILEINFO
         Dim ret As Icon
         'ICON GET
-        hImg = SHGetFileInfo(fileName, 0, shinfo, CType(Marshal.SizeOf(shinfo), UInteger), SHGFI_ICON Or CType(flags, UInteger))
+        hImg = SHGetFileInfo(fileName, 0, shinfo, Marshal.SizeOf(shinfo), SHGFI_ICON Or flags)
 
         ' Cloned before DestroyIcon for the same reason as in ExtractIcon.
         ret = Icon.FromHandle(shinfo.hIcon).Clone()
