@@ -53,11 +53,10 @@ Public Class Form1
 
     'GET ICON
     Private Shared Function GetIcon(fileName As String, flags As IconSize) As Icon
-        Dim hImg As IntPtr
         Dim shinfo = New SHFILEINFO
         Dim ret As Icon
         'ICON GET
-        hImg = SHGetFileInfo(fileName, 0, shinfo, Marshal.SizeOf(shinfo), SHGFI_ICON Or flags)
+        SHGetFileInfo(fileName, 0, shinfo, Marshal.SizeOf(shinfo), SHGFI_ICON Or flags)
 
         ' Cloned before DestroyIcon for the same reason as in ExtractIcon.
         ret = Icon.FromHandle(shinfo.hIcon).Clone()
